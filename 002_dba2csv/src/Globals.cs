@@ -229,7 +229,7 @@ public static class Globals
             return new List<Occurrence> { first };
         }
         List<Occurrence> result = new List<Occurrence>();
-        foreach (DateTime start in RepeatDates(first.Start, brand, interval, days, weekday, week))
+        foreach (DateTime start in RepeatDates(first.Start, until, brand, interval, days, weekday, week))
         {
             if (start.Date > until || result.Count >= numRecur)
             {
@@ -245,8 +245,9 @@ public static class Globals
 
     /// <summary>
     /// The dates a repeating entry falls on from its start, in order, with the start's time of day.
+    /// Weekly and monthly-by-day steps end at until themselves, since a step may yield no date.
     /// </summary>
-    private static IEnumerable<DateTime> RepeatDates(DateTime start, int brand, int interval, int days, int weekday, int week)
+    private static IEnumerable<DateTime> RepeatDates(DateTime start, DateTime until, int brand, int interval, int days, int weekday, int week)
     {
         C_DateFunctions dateFunctions = new C_DateFunctions();
         DateTime firstWeek = new C_DateWizard(start).FirstDateInWeek.Date;
@@ -260,6 +261,10 @@ public static class Globals
                     break;
                 case 2:
                     DateTime day = start.AddDays(step);
+                    if (day.Date > until)
+                    {
+                        yield break;
+                    }
                     int weeks = (new C_DateWizard(day).FirstDateInWeek.Date - firstWeek).Days / 7;
                     if (weeks % interval == 0 && (days >> (int)day.DayOfWeek & 1) != 0)
                     {
@@ -268,6 +273,10 @@ public static class Globals
                     break;
                 case 3:
                     wizard.AddMonths(step * interval);
+                    if (wizard.BaseDate.Date > until)
+                    {
+                        yield break;
+                    }
                     DateTime date = dateFunctions.NthDayInMonth(wizard.BaseMonthNumber, week == 4 ? 5 : week + 1, weekday, wizard.BaseYear);
                     if (date >= start.Date)
                     {
