@@ -305,7 +305,7 @@ Public Class C_DateWizard
             If Not (datesToSkip Is Nothing) Then
                For iCount = 0 To datesToSkip.GetUpperBound(0)
                   If IsDate(datesToSkip(iCount)) Then
-                     If DateDiff(Microsoft.VisualBasic.DateInterval.Day, _dteBaseDate, datesToSkip(iCount)) = 0 Then
+                     If DateDiff(Microsoft.VisualBasic.DateInterval.Day, _dteBaseDate.Date, datesToSkip(iCount)) = 0 Then
                         blnIsSkippedDate = True
                         Exit For
                      End If
@@ -665,10 +665,11 @@ Public Class C_DateWizard
    End Sub
 
    Private Sub SetTimestamp()
+      Dim dteNow As Date = Now
 
-      _intBaseHour = Now.Hour
-      _intBaseMinute = Now.Minute
-      _intBaseSecond = Now.Second
+      _intBaseHour = dteNow.Hour
+      _intBaseMinute = dteNow.Minute
+      _intBaseSecond = dteNow.Second
 
    End Sub
 
@@ -743,13 +744,14 @@ Public Class C_DateWizard
          BaseWorkdayInMonth = 0
 
          ' Counts workdays from day 1 through the base day inclusive, moving the base date. The
-         ' base date is put back directly afterwards.
+         ' base date is put back through BaseDate, which rebuilds the fiscal table when the count
+         ' stepped into the next month.
          For iCount = 1 To intNumberOfDays
             If IsWorkday() Then BaseWorkdayInMonth += 1
             AddDays(1)
          Next
 
-         _dteBaseDate = dteOriginalBase
+         BaseDate = dteOriginalBase
 
       End Get
    End Property
@@ -1291,7 +1293,7 @@ Public Class C_DateWizard
 
             ' Before the 15th, including on the 1st, this returns the 1st. From the 15th onward it
             ' returns the 15th. It never reaches back into the previous month.
-            If CType(DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate, CDate(fifteenthOfMonth)), Long) > 0 Then
+            If CType(DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate.Date, CDate(fifteenthOfMonth)), Long) > 0 Then
                 strReturnDate = firstOfMonth
             Else
                 strReturnDate = fifteenthOfMonth

@@ -115,6 +115,9 @@ Public Class DateTests
         wizard.AddWorkdays(-6)
         Assert.Equal(#2/29/2024#, wizard.BaseDate)
         Assert.Equal("1/2024", wizard.FirstFiscalMonthAndYear)
+        wizard = New C_DateWizard(#3/8/2024 10:00:00 AM#)
+        wizard.AddWorkdays(2, {#3/12/2024#})
+        Assert.Equal(#3/13/2024 10:00:00 AM#, wizard.BaseDate)
     End Sub
 
     <Fact>
@@ -128,6 +131,9 @@ Public Class DateTests
         wizard.SetNthWorkdayInMonth(22)
         Assert.Equal(#3/5/2024#, wizard.BaseDate)
         Assert.Equal(-1, New C_DateWizard(#3/9/2024#).BaseWorkdayInMonth)
+        wizard = New C_DateWizard(#12/31/2024#)
+        Assert.Equal(22, wizard.BaseWorkdayInMonth)
+        Assert.Equal("1/2024", wizard.FirstFiscalMonthAndYear)
     End Sub
 
     <Fact>
@@ -247,6 +253,7 @@ Public Class DateTests
         Assert.Equal(#3/15/2024#, New C_DateWizard(#3/15/2024#).Next1stOr15th)
         Assert.Equal(#4/1/2024#, New C_DateWizard(#3/20/2024#).Next1stOr15th)
         Assert.Equal(#3/1/2024#, New C_DateWizard(#3/14/2024#).Previous1stOr15th)
+        Assert.Equal(#3/1/2024#, New C_DateWizard(#3/14/2024 10:00:00 AM#).Previous1stOr15th)
         Assert.Equal(#3/15/2024#, New C_DateWizard(#3/20/2024#).Previous1stOr15th)
     End Sub
 
