@@ -1426,8 +1426,8 @@ public class Form1 : System.Windows.Forms.Form
     }
 
     /// <summary>
-    /// This fires on both hide and show. Whenever Globals.FilePath is non-empty it reloads the file
-    /// bytes and starts a fresh conversion.
+    /// This fires on both hide and show. On show, whenever Globals.FilePath is non-empty, it reloads
+    /// the file bytes and starts a fresh conversion.
     /// </summary>
     private void Form1_VisibleChanged(object sender, EventArgs e)
     {
@@ -1452,7 +1452,7 @@ public class Form1 : System.Windows.Forms.Form
         }
         try
         {
-            if (!string.IsNullOrEmpty(Globals.FilePath))
+            if (this.Visible && !string.IsNullOrEmpty(Globals.FilePath))
             {
                 Globals.FileBytes = MyProject.Computer.FileSystem.ReadAllBytes(Globals.FilePath);
                 // Marks the run as a new file, so the category list is rebuilt when it completes.
@@ -1472,8 +1472,9 @@ public class Form1 : System.Windows.Forms.Form
                 BackgroundWorker1.RunWorkerAsync();
             }
         }
-        catch (Exception)
+        catch (Exception ex)
         {
+            Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, null);
         }
     }
 
@@ -1586,6 +1587,7 @@ public class Form1 : System.Windows.Forms.Form
         SaveForOutlookToolStripMenuItem.Enabled = false;
         Button2.Enabled = false;
         Button3.Enabled = false;
+        Globals.FilePath = string.Empty;
         Globals.FileName = string.Empty;
         Globals.FileBytes = null;
     }
@@ -1728,6 +1730,10 @@ public class Form1 : System.Windows.Forms.Form
     /// </summary>
     private void BackgroundWorker1_RunWorkerCompleted(object sender, System.ComponentModel.RunWorkerCompletedEventArgs e)
     {
+        if (e.Error != null)
+        {
+            Interaction.MsgBox(e.Error.Message, MsgBoxStyle.Critical, null);
+        }
         Globals.FinishConversion();
         Globals.ShowResults();
         // Categories are appended only after a new file, because the list was cleared only in that
@@ -1751,6 +1757,7 @@ public class Form1 : System.Windows.Forms.Form
         if (MyProject.Computer.FileSystem.FileExists(Globals.AppFolder + StringTable.Get(-376801906)))
         {
             btnWarnings.Enabled = true;
+            DeleteLogToolStripMenuItem.Enabled = true;
             DeleteLogToolStripMenuItem.Visible = true;
         }
     }
@@ -1903,6 +1910,11 @@ public class Form1 : System.Windows.Forms.Form
             if (answer == MsgBoxResult.Yes)
             {
                 recalculate();
+                // A changed run converts on the worker: its output is in the box once it completes.
+                while (BackgroundWorker1.IsBusy)
+                {
+                    System.Windows.Forms.Application.DoEvents();
+                }
                 SaveForOutlook();
             }
             if (answer == MsgBoxResult.No)
@@ -1964,6 +1976,11 @@ public class Form1 : System.Windows.Forms.Form
             if (answer == MsgBoxResult.Yes)
             {
                 recalculate();
+                // A changed run converts on the worker: its output is in the box once it completes.
+                while (BackgroundWorker1.IsBusy)
+                {
+                    System.Windows.Forms.Application.DoEvents();
+                }
                 SaveForGoogle();
             }
             if (answer == MsgBoxResult.No)

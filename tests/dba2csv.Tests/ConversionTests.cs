@@ -46,6 +46,23 @@ public class ConversionTests
     }
 
     [Fact]
+    public void ASecondFileIsConvertedInsteadOfTheFirst()
+    {
+        Form1 form = App.Open();
+        string path = Path.GetTempFileName();
+        File.WriteAllText(path, "Subject,Start Date");
+
+        form.OpenToolStripMenuItem.PerformClick();
+        Assert.False(form.BackgroundWorker1.IsBusy);
+        Globals.FilePath = path;
+        MyProject.Forms.FileForm.ButtonCancel.PerformClick();
+        App.Pump(form);
+
+        Assert.Single(App.Lines(form));
+        Assert.Empty(form.ListBox1.Items);
+    }
+
+    [Fact]
     public void RecurrencesFollowTheOptionThroughRecalculate()
     {
         Form1 form = App.Open();
