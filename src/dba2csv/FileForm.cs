@@ -78,15 +78,15 @@ public class FileForm : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.ButtonBrowse_Click;
+            EventHandler handler = this.ButtonBrowse_Click;
             if (_ButtonBrowse != null)
             {
-                _ButtonBrowse.Click -= _default1;
+                _ButtonBrowse.Click -= handler;
             }
             _ButtonBrowse = value;
             if (_ButtonBrowse != null)
             {
-                _ButtonBrowse.Click += _default1;
+                _ButtonBrowse.Click += handler;
             }
         }
     }
@@ -100,15 +100,15 @@ public class FileForm : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.ButtonCancel_Click;
+            EventHandler handler = this.ButtonCancel_Click;
             if (_ButtonCancel != null)
             {
-                _ButtonCancel.Click -= _default1;
+                _ButtonCancel.Click -= handler;
             }
             _ButtonCancel = value;
             if (_ButtonCancel != null)
             {
-                _ButtonCancel.Click += _default1;
+                _ButtonCancel.Click += handler;
             }
         }
     }

@@ -606,15 +606,15 @@ public class Form1 : System.Windows.Forms.Form
         {
             // Reassigning the control moves the Click handler off the old instance and onto the
             // new one, so it is never attached twice.
-            EventHandler _default1 = this.OpenToolStripMenuItem_Click;
+            EventHandler handler = this.OpenToolStripMenuItem_Click;
             if (_OpenToolStripMenuItem != null)
             {
-                _OpenToolStripMenuItem.Click -= _default1;
+                _OpenToolStripMenuItem.Click -= handler;
             }
             _OpenToolStripMenuItem = value;
             if (_OpenToolStripMenuItem != null)
             {
-                _OpenToolStripMenuItem.Click += _default1;
+                _OpenToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -630,15 +630,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.CloseToolStripMenuItem_Click;
+            EventHandler handler = this.CloseToolStripMenuItem_Click;
             if (_CloseToolStripMenuItem != null)
             {
-                _CloseToolStripMenuItem.Click -= _default1;
+                _CloseToolStripMenuItem.Click -= handler;
             }
             _CloseToolStripMenuItem = value;
             if (_CloseToolStripMenuItem != null)
             {
-                _CloseToolStripMenuItem.Click += _default1;
+                _CloseToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -654,15 +654,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.ExitToolStripMenuItem_Click;
+            EventHandler handler = this.ExitToolStripMenuItem_Click;
             if (_ExitToolStripMenuItem != null)
             {
-                _ExitToolStripMenuItem.Click -= _default1;
+                _ExitToolStripMenuItem.Click -= handler;
             }
             _ExitToolStripMenuItem = value;
             if (_ExitToolStripMenuItem != null)
             {
-                _ExitToolStripMenuItem.Click += _default1;
+                _ExitToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -680,15 +680,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.NumericUpDown1_ValueChanged;
+            EventHandler handler = this.NumericUpDown1_ValueChanged;
             if (_NumericUpDown1 != null)
             {
-                _NumericUpDown1.ValueChanged -= _default1;
+                _NumericUpDown1.ValueChanged -= handler;
             }
             _NumericUpDown1 = value;
             if (_NumericUpDown1 != null)
             {
-                _NumericUpDown1.ValueChanged += _default1;
+                _NumericUpDown1.ValueChanged += handler;
             }
         }
     }
@@ -704,15 +704,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.Buttonadjust_Click;
+            EventHandler handler = this.Buttonadjust_Click;
             if (_Buttonadjust != null)
             {
-                _Buttonadjust.Click -= _default1;
+                _Buttonadjust.Click -= handler;
             }
             _Buttonadjust = value;
             if (_Buttonadjust != null)
             {
-                _Buttonadjust.Click += _default1;
+                _Buttonadjust.Click += handler;
             }
         }
     }
@@ -728,15 +728,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.SaveToolStripMenuItem_Click;
+            EventHandler handler = this.SaveToolStripMenuItem_Click;
             if (_SaveToolStripMenuItem != null)
             {
-                _SaveToolStripMenuItem.Click -= _default1;
+                _SaveToolStripMenuItem.Click -= handler;
             }
             _SaveToolStripMenuItem = value;
             if (_SaveToolStripMenuItem != null)
             {
-                _SaveToolStripMenuItem.Click += _default1;
+                _SaveToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -761,15 +761,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.CheckBox1_CheckedChanged;
+            EventHandler handler = this.CheckBox1_CheckedChanged;
             if (_CheckBox1 != null)
             {
-                _CheckBox1.CheckedChanged -= _default1;
+                _CheckBox1.CheckedChanged -= handler;
             }
             _CheckBox1 = value;
             if (_CheckBox1 != null)
             {
-                _CheckBox1.CheckedChanged += _default1;
+                _CheckBox1.CheckedChanged += handler;
             }
         }
     }
@@ -786,15 +786,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.NumericUpDown2_ValueChanged;
+            EventHandler handler = this.NumericUpDown2_ValueChanged;
             if (_NumericUpDown2 != null)
             {
-                _NumericUpDown2.ValueChanged -= _default1;
+                _NumericUpDown2.ValueChanged -= handler;
             }
             _NumericUpDown2 = value;
             if (_NumericUpDown2 != null)
             {
-                _NumericUpDown2.ValueChanged += _default1;
+                _NumericUpDown2.ValueChanged += handler;
             }
         }
     }
@@ -812,15 +812,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.CheckBox2_CheckedChanged;
+            EventHandler handler = this.CheckBox2_CheckedChanged;
             if (_CheckBox2 != null)
             {
-                _CheckBox2.CheckedChanged -= _default1;
+                _CheckBox2.CheckedChanged -= handler;
             }
             _CheckBox2 = value;
             if (_CheckBox2 != null)
             {
-                _CheckBox2.CheckedChanged += _default1;
+                _CheckBox2.CheckedChanged += handler;
             }
         }
     }
@@ -837,15 +837,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.HelpOnlineToolStripMenuItem_Click;
+            EventHandler handler = this.HelpOnlineToolStripMenuItem_Click;
             if (_HelpOnlineToolStripMenuItem != null)
             {
-                _HelpOnlineToolStripMenuItem.Click -= _default1;
+                _HelpOnlineToolStripMenuItem.Click -= handler;
             }
             _HelpOnlineToolStripMenuItem = value;
             if (_HelpOnlineToolStripMenuItem != null)
             {
-                _HelpOnlineToolStripMenuItem.Click += _default1;
+                _HelpOnlineToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -861,15 +861,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.AboutToolStripMenuItem_Click;
+            EventHandler handler = this.AboutToolStripMenuItem_Click;
             if (_AboutToolStripMenuItem != null)
             {
-                _AboutToolStripMenuItem.Click -= _default1;
+                _AboutToolStripMenuItem.Click -= handler;
             }
             _AboutToolStripMenuItem = value;
             if (_AboutToolStripMenuItem != null)
             {
-                _AboutToolStripMenuItem.Click += _default1;
+                _AboutToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -888,21 +888,21 @@ public class Form1 : System.Windows.Forms.Form
         set
         {
             // All three worker events move together with the worker instance.
-            System.ComponentModel.ProgressChangedEventHandler _default1 = this.backgroundWorker1_ProgressChanged;
-            System.ComponentModel.RunWorkerCompletedEventHandler _default2 = this.BackgroundWorker1_RunWorkerCompleted;
-            System.ComponentModel.DoWorkEventHandler _default3 = this.BackgroundWorker1_DoWork;
+            System.ComponentModel.ProgressChangedEventHandler progressChanged = this.backgroundWorker1_ProgressChanged;
+            System.ComponentModel.RunWorkerCompletedEventHandler runWorkerCompleted = this.BackgroundWorker1_RunWorkerCompleted;
+            System.ComponentModel.DoWorkEventHandler doWork = this.BackgroundWorker1_DoWork;
             if (_BackgroundWorker1 != null)
             {
-                _BackgroundWorker1.ProgressChanged -= _default1;
-                _BackgroundWorker1.RunWorkerCompleted -= _default2;
-                _BackgroundWorker1.DoWork -= _default3;
+                _BackgroundWorker1.ProgressChanged -= progressChanged;
+                _BackgroundWorker1.RunWorkerCompleted -= runWorkerCompleted;
+                _BackgroundWorker1.DoWork -= doWork;
             }
             _BackgroundWorker1 = value;
             if (_BackgroundWorker1 != null)
             {
-                _BackgroundWorker1.ProgressChanged += _default1;
-                _BackgroundWorker1.RunWorkerCompleted += _default2;
-                _BackgroundWorker1.DoWork += _default3;
+                _BackgroundWorker1.ProgressChanged += progressChanged;
+                _BackgroundWorker1.RunWorkerCompleted += runWorkerCompleted;
+                _BackgroundWorker1.DoWork += doWork;
             }
         }
     }
@@ -918,15 +918,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.SaveSettingsToolStripMenuItem_Click;
+            EventHandler handler = this.SaveSettingsToolStripMenuItem_Click;
             if (_SaveSettingsToolStripMenuItem != null)
             {
-                _SaveSettingsToolStripMenuItem.Click -= _default1;
+                _SaveSettingsToolStripMenuItem.Click -= handler;
             }
             _SaveSettingsToolStripMenuItem = value;
             if (_SaveSettingsToolStripMenuItem != null)
             {
-                _SaveSettingsToolStripMenuItem.Click += _default1;
+                _SaveSettingsToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -942,15 +942,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.DateTimePicker1_ValueChanged;
+            EventHandler handler = this.DateTimePicker1_ValueChanged;
             if (_DateTimePicker1 != null)
             {
-                _DateTimePicker1.ValueChanged -= _default1;
+                _DateTimePicker1.ValueChanged -= handler;
             }
             _DateTimePicker1 = value;
             if (_DateTimePicker1 != null)
             {
-                _DateTimePicker1.ValueChanged += _default1;
+                _DateTimePicker1.ValueChanged += handler;
             }
         }
     }
@@ -966,15 +966,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.DateTimePicker2_ValueChanged;
+            EventHandler handler = this.DateTimePicker2_ValueChanged;
             if (_DateTimePicker2 != null)
             {
-                _DateTimePicker2.ValueChanged -= _default1;
+                _DateTimePicker2.ValueChanged -= handler;
             }
             _DateTimePicker2 = value;
             if (_DateTimePicker2 != null)
             {
-                _DateTimePicker2.ValueChanged += _default1;
+                _DateTimePicker2.ValueChanged += handler;
             }
         }
     }
@@ -991,15 +991,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.CheckBox3_CheckedChanged;
+            EventHandler handler = this.CheckBox3_CheckedChanged;
             if (_CheckBox3 != null)
             {
-                _CheckBox3.CheckedChanged -= _default1;
+                _CheckBox3.CheckedChanged -= handler;
             }
             _CheckBox3 = value;
             if (_CheckBox3 != null)
             {
-                _CheckBox3.CheckedChanged += _default1;
+                _CheckBox3.CheckedChanged += handler;
             }
         }
     }
@@ -1015,15 +1015,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.ListBox1_SelectedIndexChanged;
+            EventHandler handler = this.ListBox1_SelectedIndexChanged;
             if (_ListBox1 != null)
             {
-                _ListBox1.SelectedIndexChanged -= _default1;
+                _ListBox1.SelectedIndexChanged -= handler;
             }
             _ListBox1 = value;
             if (_ListBox1 != null)
             {
-                _ListBox1.SelectedIndexChanged += _default1;
+                _ListBox1.SelectedIndexChanged += handler;
             }
         }
     }
@@ -1039,15 +1039,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.DeleteLicenceToolStripMenuItem_Click;
+            EventHandler handler = this.DeleteLicenceToolStripMenuItem_Click;
             if (_DeleteLicenceToolStripMenuItem != null)
             {
-                _DeleteLicenceToolStripMenuItem.Click -= _default1;
+                _DeleteLicenceToolStripMenuItem.Click -= handler;
             }
             _DeleteLicenceToolStripMenuItem = value;
             if (_DeleteLicenceToolStripMenuItem != null)
             {
-                _DeleteLicenceToolStripMenuItem.Click += _default1;
+                _DeleteLicenceToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -1063,15 +1063,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.btnWarnings_Click;
+            EventHandler handler = this.btnWarnings_Click;
             if (_btnWarnings != null)
             {
-                _btnWarnings.Click -= _default1;
+                _btnWarnings.Click -= handler;
             }
             _btnWarnings = value;
             if (_btnWarnings != null)
             {
-                _btnWarnings.Click += _default1;
+                _btnWarnings.Click += handler;
             }
         }
     }
@@ -1087,15 +1087,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.DeleteLogToolStripMenuItem_Click;
+            EventHandler handler = this.DeleteLogToolStripMenuItem_Click;
             if (_DeleteLogToolStripMenuItem != null)
             {
-                _DeleteLogToolStripMenuItem.Click -= _default1;
+                _DeleteLogToolStripMenuItem.Click -= handler;
             }
             _DeleteLogToolStripMenuItem = value;
             if (_DeleteLogToolStripMenuItem != null)
             {
-                _DeleteLogToolStripMenuItem.Click += _default1;
+                _DeleteLogToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -1111,15 +1111,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.SaveForOutlookToolStripMenuItem_Click;
+            EventHandler handler = this.SaveForOutlookToolStripMenuItem_Click;
             if (_SaveForOutlookToolStripMenuItem != null)
             {
-                _SaveForOutlookToolStripMenuItem.Click -= _default1;
+                _SaveForOutlookToolStripMenuItem.Click -= handler;
             }
             _SaveForOutlookToolStripMenuItem = value;
             if (_SaveForOutlookToolStripMenuItem != null)
             {
-                _SaveForOutlookToolStripMenuItem.Click += _default1;
+                _SaveForOutlookToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -1137,15 +1137,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.DSTCheckBox_CheckedChanged;
+            EventHandler handler = this.DSTCheckBox_CheckedChanged;
             if (_DSTCheckBox != null)
             {
-                _DSTCheckBox.CheckedChanged -= _default1;
+                _DSTCheckBox.CheckedChanged -= handler;
             }
             _DSTCheckBox = value;
             if (_DSTCheckBox != null)
             {
-                _DSTCheckBox.CheckedChanged += _default1;
+                _DSTCheckBox.CheckedChanged += handler;
             }
         }
     }
@@ -1186,15 +1186,15 @@ public class Form1 : System.Windows.Forms.Form
         set
         {
             // Button3 shares the Save for Outlook handler.
-            EventHandler _default1 = this.SaveForOutlookToolStripMenuItem_Click;
+            EventHandler handler = this.SaveForOutlookToolStripMenuItem_Click;
             if (_Button3 != null)
             {
-                _Button3.Click -= _default1;
+                _Button3.Click -= handler;
             }
             _Button3 = value;
             if (_Button3 != null)
             {
-                _Button3.Click += _default1;
+                _Button3.Click += handler;
             }
         }
     }
@@ -1211,15 +1211,15 @@ public class Form1 : System.Windows.Forms.Form
         set
         {
             // Button2 shares the Save for Google handler.
-            EventHandler _default1 = this.SaveToolStripMenuItem_Click;
+            EventHandler handler = this.SaveToolStripMenuItem_Click;
             if (_Button2 != null)
             {
-                _Button2.Click -= _default1;
+                _Button2.Click -= handler;
             }
             _Button2 = value;
             if (_Button2 != null)
             {
-                _Button2.Click += _default1;
+                _Button2.Click += handler;
             }
         }
     }
@@ -1236,15 +1236,15 @@ public class Form1 : System.Windows.Forms.Form
         set
         {
             // Button1 shares the Add File menu handler.
-            EventHandler _default1 = this.OpenToolStripMenuItem_Click;
+            EventHandler handler = this.OpenToolStripMenuItem_Click;
             if (_Button1 != null)
             {
-                _Button1.Click -= _default1;
+                _Button1.Click -= handler;
             }
             _Button1 = value;
             if (_Button1 != null)
             {
-                _Button1.Click += _default1;
+                _Button1.Click += handler;
             }
         }
     }
@@ -1260,15 +1260,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.GetActivationCodeToolStripMenuItem_Click;
+            EventHandler handler = this.GetActivationCodeToolStripMenuItem_Click;
             if (_GetActivationCodeToolStripMenuItem != null)
             {
-                _GetActivationCodeToolStripMenuItem.Click -= _default1;
+                _GetActivationCodeToolStripMenuItem.Click -= handler;
             }
             _GetActivationCodeToolStripMenuItem = value;
             if (_GetActivationCodeToolStripMenuItem != null)
             {
-                _GetActivationCodeToolStripMenuItem.Click += _default1;
+                _GetActivationCodeToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -1286,15 +1286,15 @@ public class Form1 : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.AllDaToolStripMenuItem_Click;
+            EventHandler handler = this.AllDaToolStripMenuItem_Click;
             if (_AllDaToolStripMenuItem != null)
             {
-                _AllDaToolStripMenuItem.Click -= _default1;
+                _AllDaToolStripMenuItem.Click -= handler;
             }
             _AllDaToolStripMenuItem = value;
             if (_AllDaToolStripMenuItem != null)
             {
-                _AllDaToolStripMenuItem.Click += _default1;
+                _AllDaToolStripMenuItem.Click += handler;
             }
         }
     }

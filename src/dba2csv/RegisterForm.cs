@@ -110,15 +110,15 @@ public class RegisterForm : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.ButtonRegister_Click;
+            EventHandler handler = this.ButtonRegister_Click;
             if (_ButtonRegister != null)
             {
-                _ButtonRegister.Click -= _default1;
+                _ButtonRegister.Click -= handler;
             }
             _ButtonRegister = value;
             if (_ButtonRegister != null)
             {
-                _ButtonRegister.Click += _default1;
+                _ButtonRegister.Click += handler;
             }
         }
     }
@@ -132,15 +132,15 @@ public class RegisterForm : System.Windows.Forms.Form
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler _default1 = this.ButtonClose_Click;
+            EventHandler handler = this.ButtonClose_Click;
             if (_ButtonClose != null)
             {
-                _ButtonClose.Click -= _default1;
+                _ButtonClose.Click -= handler;
             }
             _ButtonClose = value;
             if (_ButtonClose != null)
             {
-                _ButtonClose.Click += _default1;
+                _ButtonClose.Click += handler;
             }
         }
     }
