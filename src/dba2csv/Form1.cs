@@ -41,7 +41,7 @@ public class Form1 : System.Windows.Forms.Form
         this.HelpOnlineToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
         this.AboutToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
         this.OptionsToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-        this.AllDaToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+        this.AllDayToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
         this.ProgressBar1 = new System.Windows.Forms.ProgressBar();
         this.Label1 = new System.Windows.Forms.Label();
         this.NumericUpDown1 = new System.Windows.Forms.NumericUpDown();
@@ -181,16 +181,16 @@ public class Form1 : System.Windows.Forms.Form
         // 
         // OptionsToolStripMenuItem
         // 
-        this.OptionsToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.AllDaToolStripMenuItem });
+        this.OptionsToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] { this.AllDayToolStripMenuItem });
         this.OptionsToolStripMenuItem.Name = "OptionsToolStripMenuItem";
         this.OptionsToolStripMenuItem.Size = new System.Drawing.Size(56, 20);
         this.OptionsToolStripMenuItem.Text = "Options";
         // 
-        // AllDaToolStripMenuItem
+        // AllDayToolStripMenuItem
         // 
-        this.AllDaToolStripMenuItem.Name = "AllDaToolStripMenuItem";
-        this.AllDaToolStripMenuItem.Size = new System.Drawing.Size(172, 22);
-        this.AllDaToolStripMenuItem.Text = "All ";
+        this.AllDayToolStripMenuItem.Name = "AllDayToolStripMenuItem";
+        this.AllDayToolStripMenuItem.Size = new System.Drawing.Size(172, 22);
+        this.AllDayToolStripMenuItem.Text = "All ";
         // 
         // ProgressBar1
         // 
@@ -1275,26 +1275,26 @@ public class Form1 : System.Windows.Forms.Form
 
     internal virtual System.Windows.Forms.Label Label10{ get; set; }
     internal virtual System.Windows.Forms.ToolStripMenuItem OptionsToolStripMenuItem{ get; set; }
-    internal virtual System.Windows.Forms.ToolStripMenuItem AllDaToolStripMenuItem
+    internal virtual System.Windows.Forms.ToolStripMenuItem AllDayToolStripMenuItem
     {
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         get
         {
-            return _AllDaToolStripMenuItem;
+            return _AllDayToolStripMenuItem;
         }
 
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
         set
         {
-            EventHandler handler = this.AllDaToolStripMenuItem_Click;
-            if (_AllDaToolStripMenuItem != null)
+            EventHandler handler = this.AllDayToolStripMenuItem_Click;
+            if (_AllDayToolStripMenuItem != null)
             {
-                _AllDaToolStripMenuItem.Click -= handler;
+                _AllDayToolStripMenuItem.Click -= handler;
             }
-            _AllDaToolStripMenuItem = value;
-            if (_AllDaToolStripMenuItem != null)
+            _AllDayToolStripMenuItem = value;
+            if (_AllDayToolStripMenuItem != null)
             {
-                _AllDaToolStripMenuItem.Click += handler;
+                _AllDayToolStripMenuItem.Click += handler;
             }
         }
     }
@@ -1326,7 +1326,7 @@ public class Form1 : System.Windows.Forms.Form
     private System.Windows.Forms.Button _Button2;
     private System.Windows.Forms.Button _Button1;
     private System.Windows.Forms.ToolStripMenuItem _GetActivationCodeToolStripMenuItem;
-    private System.Windows.Forms.ToolStripMenuItem _AllDaToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem _AllDayToolStripMenuItem;
     
     private System.ComponentModel.BackgroundWorker _BackgroundWorker1;
     /// <summary>
@@ -1439,11 +1439,11 @@ public class Form1 : System.Windows.Forms.Form
             Globals.AllDayEvents = Conversions.ToBoolean(MySettings.Default[StringTable.Get(-376801870)]);
             if (Globals.AllDayEvents)
             {
-                AllDaToolStripMenuItem.Checked = true;
+                AllDayToolStripMenuItem.Checked = true;
             }
             else
             {
-                AllDaToolStripMenuItem.Checked = false;
+                AllDayToolStripMenuItem.Checked = false;
             }
         }
         catch (Exception)
@@ -2047,17 +2047,17 @@ public class Form1 : System.Windows.Forms.Form
     /// <summary>
     /// Flips the all-day setting and marks the output as pending, even when there is no output yet.
     /// </summary>
-    private void AllDaToolStripMenuItem_Click(object sender, EventArgs e)
+    private void AllDayToolStripMenuItem_Click(object sender, EventArgs e)
     {
         if (Globals.AllDayEvents)
         {
             Globals.AllDayEvents = false;
-            AllDaToolStripMenuItem.Checked = false;
+            AllDayToolStripMenuItem.Checked = false;
         }
         else
         {
             Globals.AllDayEvents = true;
-            AllDaToolStripMenuItem.Checked = true;
+            AllDayToolStripMenuItem.Checked = true;
         }
         Buttonadjust.Enabled = true;
         Buttonadjust.BackColor = System.Drawing.Color.Red;

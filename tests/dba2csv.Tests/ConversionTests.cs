@@ -126,7 +126,7 @@ public class ConversionTests
         form.recalculate();
         Assert.Equal("Holiday,04/12/2010,12:00 AM,04/12/2010,12:00 AM,False,,True", App.Lines(form, "Holiday")[0]);
 
-        form.AllDaToolStripMenuItem.PerformClick();
+        form.AllDayToolStripMenuItem.PerformClick();
         form.recalculate();
         Assert.Equal("Holiday,04/12/2010,,04/12/2010,,True,,True", App.Lines(form, "Holiday")[0]);
         Assert.Equal("Stand-up,06/01/2010,07:00 AM,06/01/2010,07:15 AM,False,,False", App.Lines(form, "Stand-up")[0]);

@@ -71,20 +71,20 @@ public class ProgramTests
     {
         Globals.AllDayEvents = false;
         Form1 form = App.Start();
-        Assert.False(form.AllDaToolStripMenuItem.Checked);
+        Assert.False(form.AllDayToolStripMenuItem.Checked);
 
-        form.AllDaToolStripMenuItem.PerformClick();
+        form.AllDayToolStripMenuItem.PerformClick();
         MySettings.Default.Reload();
         Assert.True(MySettings.Default.AllDayEvents);
         form.Hide();
-        form.AllDaToolStripMenuItem.Checked = false;
+        form.AllDayToolStripMenuItem.Checked = false;
         form.Show();
-        Assert.True(form.AllDaToolStripMenuItem.Checked);
+        Assert.True(form.AllDayToolStripMenuItem.Checked);
 
-        form.AllDaToolStripMenuItem.PerformClick();
+        form.AllDayToolStripMenuItem.PerformClick();
         form.Hide();
         form.Show();
-        Assert.False(form.AllDaToolStripMenuItem.Checked);
+        Assert.False(form.AllDayToolStripMenuItem.Checked);
         Assert.False(Globals.AllDayEvents);
     }
 }
