@@ -1344,7 +1344,7 @@ public class Form1 : System.Windows.Forms.Form
         this.FormClosing += Form1_FormClosing;
         this.Load += Form1_Load;
         this.VisibleChanged += Form1_VisibleChanged;
-        this.Shown += Hack_Form1_Shown;
+        this.Shown += Form1_Shown;
         // This call is required by the designer.
         InitializeComponent();
     }
@@ -1478,7 +1478,7 @@ public class Form1 : System.Windows.Forms.Form
         }
     }
 
-    private void Hack_Form1_Shown(object sender, EventArgs e)
+    private void Form1_Shown(object sender, EventArgs e)
     {
     }
 
