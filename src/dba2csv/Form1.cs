@@ -1400,8 +1400,7 @@ public class Form1 : System.Windows.Forms.Form
             int created = Conversions.ToInteger(Globals.CreateLicence(Globals.TrialInfo));
         }
         // The Messages button and the log delete item are usable only while the log file exists.
-        bool logExists = MyProject.Computer.FileSystem.FileExists(Globals.AppFolder + StringTable.Get(-376801906));
-        if (logExists)
+        if (MyProject.Computer.FileSystem.FileExists(Globals.AppFolder + StringTable.Get(-376801906)))
         {
             btnWarnings.Enabled = true;
             DeleteLogToolStripMenuItem.Enabled = true;
@@ -1770,7 +1769,7 @@ public class Form1 : System.Windows.Forms.Form
     {
         for (int index = 0; index <= Globals.Categories.Count - 1; index++)
         {
-            Category category = (Category)Globals.Categories[index];
+            Category category = Globals.Categories[index];
             ListBox1.Items.Add(category.GetName());
         }
     }
@@ -1837,7 +1836,7 @@ public class Form1 : System.Windows.Forms.Form
         {
             return;
         }
-        Category category = (Category)Globals.Categories[ListBox1.SelectedIndex];
+        Category category = Globals.Categories[ListBox1.SelectedIndex];
         // Filtering by category needs no reconversion. It is only flagged as pending for
         // ShowResults.
         Globals.CategoryFilter = category.GetId();
