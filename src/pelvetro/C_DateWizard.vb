@@ -40,7 +40,7 @@ Public Class C_DateWizard
       Dim objDateFunctions As New C_DateFunctions
 
       If objDateFunctions.GoodDateElements(baseMonth, 1, Now.Year, True, True, True) Then
-         _dteBaseDate = objDateFunctions.BuildDate(baseMonth.ToString, "1", Now.Year.ToString)
+         _dteBaseDate = objDateFunctions.BuildDate(baseMonth.ToString, strONE, Now.Year.ToString)
          SetTimestamp()
       Else
          SetDefaultBaseDate()
@@ -64,7 +64,7 @@ Public Class C_DateWizard
       Dim objDateFunctions As New C_DateFunctions
 
       If objDateFunctions.GoodDateElements(baseMonth, 1, baseYear, True, True, True) Then
-         _dteBaseDate = objDateFunctions.BuildDate(baseMonth.ToString, "1", baseYear.ToString)
+         _dteBaseDate = objDateFunctions.BuildDate(baseMonth.ToString, strONE, baseYear.ToString)
          SetTimestamp()
       Else
          SetDefaultBaseDate()
@@ -127,7 +127,7 @@ Public Class C_DateWizard
                   objDateFunctions = New C_DateFunctions
 
                   If objDateFunctions.GoodDateElements(baseMonth, 1, baseYear, True, True, True) Then
-                     _dteBaseDate = objDateFunctions.BuildDate(baseMonth.ToString, "1", baseYear.ToString)
+                     _dteBaseDate = objDateFunctions.BuildDate(baseMonth.ToString, strONE, baseYear.ToString)
                      SetOrdinalWeekAndDay(baseOrdinalWeek, baseWeekday)
                      ' This runs again because the first call built the fiscal years around Now,
                      ' not around the new base date.
@@ -554,11 +554,11 @@ Public Class C_DateWizard
    ''' run 0 to 23, so 9:05:07 gives "090507".
    ''' </summary>
    Private Function CurrentTimestamp() As String
-      Dim sbReturnString As New System.Text.StringBuilder(_intBaseHour.ToString.PadLeft(2, CType("0", Char)))
+      Dim sbReturnString As New System.Text.StringBuilder(_intBaseHour.ToString.PadLeft(2, CType(strZERO, Char)))
 
       With sbReturnString
-         .Append(_intBaseMinute.ToString.PadLeft(2, CType("0", Char)))
-         .Append(_intBaseSecond.ToString.PadLeft(2, CType("0", Char)))
+         .Append(_intBaseMinute.ToString.PadLeft(2, CType(strZERO, Char)))
+         .Append(_intBaseSecond.ToString.PadLeft(2, CType(strZERO, Char)))
       End With
 
       CurrentTimestamp = sbReturnString.ToString
@@ -832,7 +832,7 @@ Public Class C_DateWizard
          Dim objDateFunctions As C_DateFunctions
 
          objDateFunctions = New C_DateFunctions
-         FirstDateInMonth = objDateFunctions.BuildDate(BaseMonthNumber.ToString, "1", _
+         FirstDateInMonth = objDateFunctions.BuildDate(BaseMonthNumber.ToString, strONE, _
                                                          BaseYear.ToString)
          objDateFunctions = Nothing
       End Get
@@ -856,7 +856,7 @@ Public Class C_DateWizard
          ' comes from the fiscal table. An out-of-range month gives the default Date.
          If GoodFiscalMonth(monthInQuarter:=monthInQuarter, fiscalMonth:=newFiscalMonth, fiscalYear:=newFiscalYear) Then
             objDateFunctions = New C_DateFunctions
-            FirstDateInQuarterMonth = objDateFunctions.BuildDate(newFiscalMonth.ToString, "1", _
+            FirstDateInQuarterMonth = objDateFunctions.BuildDate(newFiscalMonth.ToString, strONE, _
                                                                   newFiscalYear.ToString)
             objDateFunctions = Nothing
          Else
@@ -934,7 +934,7 @@ Public Class C_DateWizard
          Dim sbDate As New System.Text.StringBuilder(_intQtr_Month(0).ToString)
 
          With sbDate
-            .Append("/")
+            .Append(strFORWARD_SLASH)
             .Append(_intQtr_Year(0).ToString)
          End With
 
@@ -1037,7 +1037,7 @@ Public Class C_DateWizard
 
       Get
          ' The day is padded to three digits, so 1 January gives "001". The highest value is 366.
-         JulianDay = BaseDayInYear.ToString.PadLeft(3, CType("0", Char))
+         JulianDay = BaseDayInYear.ToString.PadLeft(3, CType(strZERO, Char))
       End Get
    End Property
 
@@ -1211,8 +1211,8 @@ Public Class C_DateWizard
          Dim firstOfMonth As String
          Dim fifteenthOfMonth As String
 
-         firstOfMonth = GetStringDate("1")
-         fifteenthOfMonth = GetStringDate("15")
+         firstOfMonth = GetStringDate(strONE)
+         fifteenthOfMonth = GetStringDate(strFIFTEEN)
 
          ' Before the 15th, the result is the base date itself when it is the 1st, and otherwise
          ' the 15th. On the 15th it is the 15th itself. After the 15th it is the 1st of the next
@@ -1288,8 +1288,8 @@ Public Class C_DateWizard
             Dim firstOfMonth As String
             Dim fifteenthOfMonth As String
 
-            firstOfMonth = GetStringDate("1")
-            fifteenthOfMonth = GetStringDate("15")
+            firstOfMonth = GetStringDate(strONE)
+            fifteenthOfMonth = GetStringDate(strFIFTEEN)
 
             ' Before the 15th, including on the 1st, this returns the 1st. From the 15th onward it
             ' returns the 15th. It never reaches back into the previous month.
@@ -1357,8 +1357,8 @@ Public Class C_DateWizard
             Dim builder As New Text.StringBuilder(CStr(BaseYear))
 
             With builder
-                .Append(CStr(BaseMonthNumber).PadLeft(2, CChar("0")))
-                .Append(CStr(BaseDayInMonth).PadLeft(2, CChar("0")))
+                .Append(CStr(BaseMonthNumber).PadLeft(2, CChar(strZERO)))
+                .Append(CStr(BaseDayInMonth).PadLeft(2, CChar(strZERO)))
             End With
 
             SortDateString = builder.ToString()
