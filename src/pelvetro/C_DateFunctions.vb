@@ -46,7 +46,7 @@ Public Class C_DateFunctions
         Dim workNbrDays As Integer
         Dim workNbrMonths As Integer
         Dim numberOfYears As Integer
-        Dim workNbrYears As Integer
+        Dim workNbrDaysLeft As Integer
 
         calcWorkspace = New C_DateInterval
 
@@ -76,10 +76,10 @@ Public Class C_DateFunctions
         ' 6 goes to Days.
         workNbrDays = CInt(DateDiff(DateInterval.Day, fromDate, thruDate, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1))
         If (workNbrDays > 6) Then
-            workNbrYears = workNbrDays Mod 7
-            workNbrWeeks = (workNbrDays - workNbrYears) \ 7
+            workNbrDaysLeft = workNbrDays Mod 7
+            workNbrWeeks = (workNbrDays - workNbrDaysLeft) \ 7
         Else
-            workNbrYears = workNbrDays
+            workNbrDaysLeft = workNbrDays
             workNbrWeeks = 0
         End If
 
@@ -87,7 +87,7 @@ Public Class C_DateFunctions
             .Years = numberOfYears
             .Months = workNbrMonths
             .Weeks = workNbrWeeks
-            .Days = workNbrYears
+            .Days = workNbrDaysLeft
         End With
 
         Return calcWorkspace
