@@ -948,10 +948,10 @@ Public Class C_DateWizard
 
    Public ReadOnly Property FirstWorkdateInMonth() As Date
       Get
-         Dim obj As New C_DateFunctions
+         Dim objDateFunctions As New C_DateFunctions
 
-         FirstWorkdateInMonth = obj.NextWorkdate(FirstDateInMonth, False)
-         obj = Nothing
+         FirstWorkdateInMonth = objDateFunctions.NextWorkdate(FirstDateInMonth, False)
+         objDateFunctions = Nothing
 
       End Get
    End Property
@@ -1096,10 +1096,10 @@ Public Class C_DateWizard
 
    Public ReadOnly Property LastWorkdateInMonth() As Date
       Get
-         Dim obj As New C_DateFunctions
+         Dim objDateFunctions As New C_DateFunctions
 
-         LastWorkdateInMonth = obj.PreviousWorkdate(LastDateInMonth, False)
-         obj = Nothing
+         LastWorkdateInMonth = objDateFunctions.PreviousWorkdate(LastDateInMonth, False)
+         objDateFunctions = Nothing
 
       End Get
    End Property
