@@ -1218,9 +1218,9 @@ Public Class C_DateWizard
          ' the 15th. On the 15th it is the 15th itself. After the 15th it is the 1st of the next
          ' month. The dates pass through strings, so formatting and parsing both rely on the
          ' current culture.
-         Select Case CType(DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate, CDate(fifteenthOfMonth)), Long)
+         Select Case DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate, CDate(fifteenthOfMonth))
             Case Is > 0
-               If CType(DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate, CDate(firstOfMonth)), Long) = 0 Then
+               If DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate, CDate(firstOfMonth)) = 0 Then
                   strReturnDate = firstOfMonth
                Else
                   strReturnDate = fifteenthOfMonth
@@ -1293,7 +1293,7 @@ Public Class C_DateWizard
 
             ' Before the 15th, including on the 1st, this returns the 1st. From the 15th onward it
             ' returns the 15th. It never reaches back into the previous month.
-            If CType(DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate.Date, CDate(fifteenthOfMonth)), Long) > 0 Then
+            If DateDiff(Microsoft.VisualBasic.DateInterval.Day, BaseDate.Date, CDate(fifteenthOfMonth)) > 0 Then
                 strReturnDate = firstOfMonth
             Else
                 strReturnDate = fifteenthOfMonth
